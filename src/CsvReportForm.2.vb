@@ -67,6 +67,8 @@ Partial Public Class CsvReportForm
                     Call MsgBox(gobjCommDB.mstrMsg_1, MsgBoxStyle.OkOnly)
                 End If
                 sr.Close()
+                ' Mono does not close a disabled form, and this host form is disabled by design.
+                Me.Enabled = True
                 Me.Close()
                 Exit Sub
             End Try

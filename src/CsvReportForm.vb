@@ -292,6 +292,8 @@ Partial Public Class CsvReportForm
         ' Must run before Shown, which copies the screen-definition arrays and reads
         ' gudt項目Data(0).
         Call subXml_画面定義_Read()
+        ' A broken screen definition has closed the form.
+        If IsDisposed Then Exit Sub
 
         With gobjSystm
             Call .subシステム_Clear_All()
@@ -314,6 +316,9 @@ Partial Public Class CsvReportForm
     ''' </summary>
     Private Sub FrmH2162KC_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Dim intLoopCnt As Integer
+
+        ' Mono raises Shown even when Load has closed the form (a broken screen definition).
+        If IsDisposed Then Exit Sub
 
         With gFrmプリント範囲
             AddHandler .Frmプリント範囲_ShownGo, AddressOf gFrmプリント範囲_ShownGo
@@ -444,6 +449,8 @@ Partial Public Class CsvReportForm
             ' Runs before ShowDialog so the dialog opens with a default output order.
             Call subCommand_処理()
             .ShowDialog()
+            ' Mono does not close a disabled form, and this host form is disabled by design.
+            Me.Enabled = True
             Me.Close()
         End With
     End Sub

@@ -321,7 +321,7 @@ Module ModH2162KC_Main
     Public gdtbWorkSN As New DataTable   'ワーク
 
     Public gdtbMain As New DataTable 'データテーブル
-    Public gcntFP As New cntFkeyPanel.cntFkeyPanel 'ファンクションパネル
+    Public gcntFP As New cntFkeyPanel86.cntFkeyPanel86 'ファンクションパネル
     Public gdtbTenpo As New DataTable  '店舗
     Public gdtbDbnri As New DataTable  '大分類
     Public gdtbBunri As New DataTable  '分類

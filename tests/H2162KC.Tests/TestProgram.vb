@@ -1,0 +1,167 @@
+Imports System.Collections.Concurrent
+Imports System.Reflection
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+Imports Oracle.DataAccess.Client
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the program as it starts itself (CsvReportForm under Application.Run, on one UI thread
+''' for all tests) against the test database, answering its message boxes and file dialogs.
+''' </summary>
+Public Module TestProgram
+    Public ReadOnly BinDir As String = Application.StartupPath
+    Public Const TestDb As String = "User Id=h2162kc;Password=h2162kc;Data Source=127.0.0.1:5432/h2162kc_test"
+
+    ''' <summary>Texts of the message boxes the program showed in the last run.</summary>
+    Public ReadOnly Messages As New List(Of String)
+    ''' <summary>The file name the next save dialog answers with (Nothing cancels it).</summary>
+    Public SaveAs As String
+
+    Private ReadOnly mqueue As New BlockingCollection(Of Action)
+    Private mthread As Thread
+
+    ''' <summary>Runs the action on the UI thread and waits for it.</summary>
+    Public Sub OnUi(ByVal action As Action)
+        If mthread Is Nothing Then
+            mthread = New Thread(Sub()
+                                     For Each queued As Action In mqueue.GetConsumingEnumerable()
+                                         queued()
+                                     Next
+                                 End Sub) With {.IsBackground = True}
+            mthread.SetApartmentState(ApartmentState.STA)
+            mthread.Start()
+        End If
+        Dim err As Exception = Nothing
+        Dim done As New ManualResetEventSlim()
+        mqueue.Add(Sub()
+                       Try
+                           action()
+                       Catch ex As Exception
+                           err = ex
+                       Finally
+                           done.Set()
+                       End Try
+                   End Sub)
+        If Not done.Wait(120000) Then Throw New TimeoutException()
+        If err IsNot Nothing Then ExceptionDispatchInfo.Capture(err).Throw()
+    End Sub
+
+    ''' <summary>The test settings: the shipped ones pointed at the test database and a test log folder.</summary>
+    Public Function TestSettings() As clsCommDB.mclsCommDB.初期設定項目
+        Dim db As New clsCommDB.mclsCommDB With {.mstrPATH = IO.Path.Combine(BinDir, "shipped")}
+        Assert.True(db.pfc共通開始(Nothing))
+        Dim settings As clsCommDB.mclsCommDB.初期設定項目 = db.Xml初期設定
+        settings.Xmlオラクル = TestDb
+        settings.XmlLOG_PATH = "TESTLOG"
+        settings.XmlCSV_WRITE_PATH = IO.Path.GetTempPath()
+        Return settings
+    End Function
+
+    Public Sub WriteSettings(ByVal settings As clsCommDB.mclsCommDB.初期設定項目)
+        Dim db As New clsCommDB.mclsCommDB With {.mstrPATH = BinDir, .Xml初期設定 = settings}
+        db.psb共通終了()
+    End Sub
+
+    ''' <summary>
+    ''' Lays the program's shared state anew, as a fresh start has it.
+    ''' </summary>
+    Public Sub ResetProgram()
+        Messages.Clear()
+        SaveAs = Nothing
+        If mcnnMate IsNot Nothing Then mcnnMate.Close()
+        mcnnMate = New OracleConnection
+        gobjCommDB = New clsCommDB.mclsCommDB
+        gobjTenpo = New clsTENPO.mclsTENPO
+        gobjRegmf = New RegisterMaster.RegisterMasterRecord
+        gobjSystm = New clsSYSTM.mclsSYSTM
+        gobjSname = New clsSNAME.mclsSNAME
+        gobjEigyo = New clsEIGYO.mclsEIGYO
+        gFrmMs_Get = New frmMASTER_GET.mfrmMASTER_GET
+        gFrm集計明細 = New Frm集計明細.mFrm集計明細
+        gFrmプリント範囲 = New Frmプリント範囲.mFrmプリント範囲
+        gobj日付管理 = New cls共通.mCls日付管理
+        gdtbSname = New DataTable
+        gudtCommandData = New Frmプリント範囲.mFrmプリント範囲.Command項目(5) {}
+        gudtチェックボックス項目Data = New Frmプリント範囲.mFrmプリント範囲.チェックボックス項目(2) {}
+        gudtラジオボックス項目Data = New Frmプリント範囲.mFrmプリント範囲.チェックボックス項目(2) {}
+        gudt項目Data = New Frmプリント範囲.mFrmプリント範囲.項目(20) {}
+        gudt帳票ヘッダー項目Data = New 帳票ヘッダー項目(4) {}
+        gdtbMain = New DataTable
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program as its Main does and runs body on the print-range screen once it is
+    ''' shown; then ends the program with F1. Message boxes are answered and recorded.
+    ''' </summary>
+    Public Sub RunProgram(ByVal body As Action(Of Frmプリント範囲.mFrmプリント範囲))
+        OnUi(Sub()
+                 ResetProgram()
+                 Dim screen As Frmプリント範囲.mFrmプリント範囲 = gFrmプリント範囲
+                 Dim err As Exception = Nothing
+                 Dim started As Boolean = False
+                 AddHandler screen.Frmプリント範囲_ShownGo,
+                     Sub()
+                         If started Then Exit Sub
+                         started = True
+                         screen.BeginInvoke(New MethodInvoker(
+                             Sub()
+                                 Try
+                                     body(screen)
+                                 Catch ex As Exception
+                                     err = ex
+                                 End Try
+                                 If screen.Visible Then screen.CntFP.cntFkey_Down_Chk(1)
+                             End Sub))
+                     End Sub
+                 Dim onError As Threading.ThreadExceptionEventHandler = Sub(sender, e)
+                                                                       err = e.Exception
+                                                                       Application.ExitThread()
+                                                                   End Sub
+                 AddHandler Application.ThreadException, onError
+                 Using timer As New Windows.Forms.Timer With {.Interval = 100}
+                     AddHandler timer.Tick, AddressOf AnswerDialogs
+                     timer.Start()
+                     Application.Run(New CsvReportForm)
+                 End Using
+                 RemoveHandler Application.ThreadException, onError
+                 If err IsNot Nothing Then ExceptionDispatchInfo.Capture(err).Throw()
+             End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Answers the program's message boxes (OK, text recorded) and save dialogs (SaveAs).
+    ''' </summary>
+    Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            Select Case frm.GetType().Name
+                Case "MessageBoxForm"
+                    Messages.Add(CStr(frm.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frm)))
+                    frm.DialogResult = DialogResult.OK
+            End Select
+        Next
+    End Sub
+
+    ''' <summary>Runs SQL on the test database.</summary>
+    Public Sub Sql(ByVal ParamArray statements() As String)
+        Using cnn As New OracleConnection(TestDb)
+            cnn.Open()
+            For Each statement As String In statements
+                Dim cmd As Common.DbCommand = cnn.CreateCommand()
+                cmd.CommandText = statement
+                cmd.ExecuteNonQuery()
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>Calls a member of the program that the program keeps to itself.</summary>
+    Public Function CallPrivate(ByVal target As Object, ByVal name As String, ParamArray args() As Object) As Object
+        Try
+            Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
+        Catch ex As TargetInvocationException
+            ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
+            Return Nothing
+        End Try
+    End Function
+End Module
