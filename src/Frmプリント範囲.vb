@@ -133,11 +133,11 @@ Namespace Global.Frmプリント範囲
 
         Public Sub New()
             Text = " "
-            ClientSize = New Size(800, 700)
+            ClientSize = New Size(880, 700)
             ControlBox = False
             KeyPreview = True
             StartPosition = FormStartPosition.CenterScreen
-            CntHP.Location = New Point(0, 0)
+            CntHP.Dock = DockStyle.Top
             CntFP.Location = New Point(2, 598)
             Controls.Add(CntHP)
             Controls.Add(CntFP)
@@ -157,7 +157,7 @@ Namespace Global.Frmプリント範囲
                     txt.Tag = intItem
                     txt.Visible = False
                     AddHandler txt.Enter, AddressOf txt_Enter
-                    AddHandler txt.Leave, AddressOf txt_Leave
+                    AddHandler txt.LostFocus, AddressOf txt_LostFocus
                     AddHandler txt.TextChanged, AddressOf txt_TextChanged
                     AddHandler txt.KeyPress, AddressOf txt_KeyPress
                     Controls.Add(txt)
@@ -218,7 +218,6 @@ Namespace Global.Frmプリント範囲
                         mtxtTo(intItem).Text = CStr(udt.mlngInitTo)
                 End Select
                 For Each txt As NnsTextBox.NnsTextBox In {mtxtFrom(intItem), mtxtTo(intItem)}
-                    txt.MaxLength = intLength
                     txt.Width = intLength * 9 + 12
                 Next
                 mtxtFrom(intItem).Location = New Point(udt.mintPosX + 130, udt.mintPosY)
@@ -340,11 +339,11 @@ Namespace Global.Frmプリント範囲
         ''' <summary>
         ''' ボックスを離れた時の入力チェック: 範囲外か日付でない時はエラーにして項目のメモを出す
         ''' </summary>
-        Private Sub txt_Leave(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub txt_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
             Dim txt As TextBox = CType(sender, TextBox)
             Dim intItem As Integer = CInt(txt.Tag)
 
-            If CntFP.ContainsFocus Then
+            If ActiveControl Is CntFP Then
                 mblnChk_Cancel = True
             End If
             If Not mblnChk_Cancel Then
