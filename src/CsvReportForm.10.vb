@@ -275,6 +275,11 @@ Partial Public Class CsvReportForm
                 blnPrn = FncSNebik_Data_Get()
             End If
 
+            'ポイント残高データ取得
+            If blnPrn = True Then
+                blnPrn = FncPoint_Data_Get()
+            End If
+
             'メインデータをソート
             '2004.02.17 Start
             If blnPrn = True Then
@@ -504,10 +509,10 @@ Partial Public Class CsvReportForm
                         Dim dataRowsTaxInfo As DataRow()
 
                         If gblnDailyTabulation = True Then
-                            Dim salesDate As Integer = CInt(rowMain("S_DATE"))
+                            Dim salesDate As Integer = CInt(rowMain("SDATE"))
                             ' The filter key must match how gdtbMain rows are keyed. The date is
                             ' part of it only in daily mode.
-                            dataRowsTaxInfo = gdtbTaxDataTable.Select(String.Format("S_DATE={0} AND TENPO={1} AND REGNO={2}", salesDate, tenpo, regno), "TAXRATE")
+                            dataRowsTaxInfo = gdtbTaxDataTable.Select(String.Format("SDATE={0} AND TENPO={1} AND REGNO={2}", salesDate, tenpo, regno), "TAXRATE")
                         Else
                             dataRowsTaxInfo = gdtbTaxDataTable.Select(String.Format("TENPO={0} AND REGNO={1}", tenpo, regno), "TAXRATE")
                         End If

@@ -271,12 +271,12 @@ Partial Public Class CsvReportForm
         Dim drwTax As DataRow
         Dim intTaxRate As Integer = CInt(row("TAXRATE"))
 
-        ' In daily mode the primary key has to be S_DATE, TENPO, REGNO, TAXRATE, so the table
+        ' In daily mode the primary key has to be SDATE, TENPO, REGNO, TAXRATE, so the table
         ' layout must match gblnDailyTabulation before this runs.
         drwTax = gdtbTaxDataTable.Rows.Find(New Object() {sdate, tenpo, regno, intTaxRate})
         If drwTax Is Nothing Then
             drwTax = gdtbTaxDataTable.NewRow()
-            drwTax("S_DATE") = sdate
+            drwTax("SDATE") = sdate
             drwTax("TENPO") = tenpo
             drwTax("REGNO") = regno
             drwTax("TAXRATE") = intTaxRate
@@ -520,6 +520,70 @@ Partial Public Class CsvReportForm
 
     End Function
 
+#End Region
+
+#Region "ポイント残高 情報抽出処理(レジ8888の取引区分28)"
+    '**********************************************************************************
+    '処 理 名：ポイント残高の取得 (TYPE 521 = 前日の残高 → 繰越、TYPE 522 = 当日の残高 → 残高)
+    '          日計ありの時は日付ごと、無しの時は期間の前日と最終日
+    '**********************************************************************************
+    Private Function FncPoint_Data_Get() As Boolean
+
+        FncPoint_Data_Get = True
+
+        Dim lngDate As Long = glngSearchFromS_date
+        Dim lngLast As Long = glngSearchToS_date
+        If gblnDailyTabulation = False Then
+            lngDate = lngLast
+        End If
+
+        Do While lngDate <= lngLast
+            Dim lngBefore As Long = CLng(Format(CDate(Format(glngSearchFromS_date, "0000/00/00")).AddDays(-1), "yyyyMMdd"))
+            If gblnDailyTabulation = True Then
+                lngBefore = CLng(Format(CDate(Format(lngDate, "0000/00/00")).AddDays(-1), "yyyyMMdd"))
+            End If
+
+            Dim strSQL As String = ""
+            strSQL = strSQL & " SELECT "
+            strSQL = strSQL & "       COALESCE(A.TENPO,0) AS GTENPO  "
+            strSQL = strSQL & "      ,COALESCE(A.REGNO,0) AS GREGNO  "
+            strSQL = strSQL & "      ,521                 AS TYPE    "
+            strSQL = strSQL & "      ,SUM(COALESCE(A.DATA11,0)) AS DATA11 "
+            strSQL = strSQL & "      ,SUM(COALESCE(A.DATA12,0)) AS DATA12 "
+            strSQL = strSQL & " FROM  URTZT A "
+            strSQL = strSQL & FncSql_Where_Set_P(CInt(lngBefore))
+            strSQL = strSQL & " GROUP BY A.TENPO , A.REGNO "
+            strSQL = strSQL & " UNION ALL "
+            strSQL = strSQL & " SELECT "
+            strSQL = strSQL & "       COALESCE(A.TENPO,0) AS GTENPO  "
+            strSQL = strSQL & "      ,COALESCE(A.REGNO,0) AS GREGNO  "
+            strSQL = strSQL & "      ,522                 AS TYPE    "
+            strSQL = strSQL & "      ,SUM(COALESCE(A.DATA11,0)) AS DATA11 "
+            strSQL = strSQL & "      ,SUM(COALESCE(A.DATA12,0)) AS DATA12 "
+            strSQL = strSQL & " FROM  URTZT A "
+            strSQL = strSQL & FncSql_Where_Set_P(CInt(lngDate))
+            strSQL = strSQL & " GROUP BY A.TENPO , A.REGNO "
+
+            If FncDATA_Get(strSQL, gdtbWorkP) = False Then
+                FncPoint_Data_Get = False
+                Exit Function
+            End If
+
+            ' 日計ありの時は、その日の行として集計する
+            If gblnDailyTabulation = True Then
+                If Not gdtbWorkP.Columns.Contains("GSDATE") Then
+                    gdtbWorkP.Columns.Add("GSDATE", GetType(Integer))
+                End If
+                For Each dROW As DataRow In gdtbWorkP.Rows
+                    dROW.Item("GSDATE") = lngDate
+                Next
+            End If
+            Call subdtbDataP_To_dtbMain_Syori()
+
+            lngDate = CLng(Format(CDate(Format(lngDate, "0000/00/00")).AddDays(1), "yyyyMMdd"))
+        Loop
+
+    End Function
 #End Region
 
 #Region "WHERE句、ORDER BY句、ＣＳＶ出力ファイル設定"

@@ -56,7 +56,7 @@ Partial Public Class CsvReportForm
                     RowM.Item("REGNO") = gItemData.intRegno
 
                     'クリア
-                    Call subMainN_Update(dROW, RowM)
+                    Call subMainSN_Update(dROW, RowM)
                     gdtbMain.Rows.Add(RowM)
                 Else
                     Call subMainSN_Update(dROW, RowM)
@@ -86,7 +86,7 @@ Partial Public Class CsvReportForm
                 RowM.Item("REGNO") = gItemData.intRegno
 
                 'クリア
-                Call subMainN_Update(dROW, RowM)
+                Call subMainSN_Update(dROW, RowM)
                 gdtbMain.Rows.Add(RowM)
             Else
                 Call subMainSN_Update(dROW, RowM)
@@ -116,7 +116,7 @@ Partial Public Class CsvReportForm
                 RowM.Item("REGNO") = gItemData.intRegno
 
                 'クリア
-                Call subMainN_Update(dROW, RowM)
+                Call subMainSN_Update(dROW, RowM)
                 gdtbMain.Rows.Add(RowM)
             Else
                 Call subMainSN_Update(dROW, RowM)

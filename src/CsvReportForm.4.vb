@@ -226,22 +226,22 @@ Partial Public Class CsvReportForm
             ' Trim turns Nothing into an empty string, and comparing a string with Nothing is
             ' treated as comparing it with "". So a blank, whitespace-only or unset name falls
             ' back to the fixed label. A name that is set is written untrimmed.
-            If Trim(gudt帳票ヘッダー項目Data(2).mstrHeaderNm23) = Nothing Then
+            If Trim(gudt帳票ヘッダー項目Data(3).mstrHeaderNm14) = Nothing Then
                 strCSV = strCSV & "免税取引回数,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(2).mstrHeaderNm23 & ","
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(3).mstrHeaderNm14 & ","
             End If
 
-            If Trim(gudt帳票ヘッダー項目Data(2).mstrHeaderNm24) = Nothing Then
+            If Trim(gudt帳票ヘッダー項目Data(3).mstrHeaderNm15) = Nothing Then
                 strCSV = strCSV & "免税対象金額,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(2).mstrHeaderNm24 & ","
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(3).mstrHeaderNm15 & ","
             End If
 
-            If Trim(gudt帳票ヘッダー項目Data(2).mstrHeaderNm25) = Nothing Then
+            If Trim(gudt帳票ヘッダー項目Data(3).mstrHeaderNm16) = Nothing Then
                 strCSV = strCSV & "免税金額,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(2).mstrHeaderNm25 & ","
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(3).mstrHeaderNm16 & ","
             End If
 
 

@@ -308,9 +308,8 @@ Partial Public Class CsvReportForm
 
         ElseIf gintIni取消中止 = 1 AndAlso gItemData.intDkubn = 0 Then
 
-            ' Types 91 and 93 add DATA3, while 92 and 94 subtract it. Both 93 and 94 feed the
-            ' VOID1 columns, so VOID1_KIN is a net figure. For example, a 93 of 500 and a 94 of
-            ' 200 leave 300, while VOID1_KAI grows by both counts.
+            ' Types 91 and 93 add DATA3, while 92 and 94 subtract it. 91 and 92 feed CANCEL1 and
+            ' CANCEL2, 93 and 94 feed VOID1 and VOID2.
             Select Case gItemData.intKubn
                 Case 91
                     RowM("CANCEL1_KAI") = CDec(RowM("CANCEL1_KAI")) + CInt(dROW("COUNT"))
@@ -322,8 +321,8 @@ Partial Public Class CsvReportForm
                     RowM("VOID1_KAI") = CDec(RowM("VOID1_KAI")) + CInt(dROW("COUNT"))
                     RowM("VOID1_KIN") = CDec(RowM("VOID1_KIN")) + CDec(dROW("DATA3"))
                 Case 94
-                    RowM("VOID1_KAI") = CDec(RowM("VOID1_KAI")) + CInt(dROW("COUNT"))
-                    RowM("VOID1_KIN") = CDec(RowM("VOID1_KIN")) - CDec(dROW("DATA3"))
+                    RowM("VOID2_KAI") = CDec(RowM("VOID2_KAI")) + CInt(dROW("COUNT"))
+                    RowM("VOID2_KIN") = CDec(RowM("VOID2_KIN")) - CDec(dROW("DATA3"))
             End Select
 
         End If

@@ -139,9 +139,54 @@ Public Module TestProgram
                 Case "MessageBoxForm"
                     Messages.Add(CStr(frm.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frm)))
                     frm.DialogResult = DialogResult.OK
+                Case "DialogForm"
+                    Dim buttons As List(Of Button) = frm.Controls.OfType(Of Button)().ToList()
+                    If SaveAs Is Nothing Then
+                        buttons.First(Function(b) b.Text = "Cancel").PerformClick()
+                    Else
+                        frm.Controls.OfType(Of ComboBox)().First(Function(c) Not c.Text.Contains("(*.")).Text = SaveAs
+                        buttons.First(Function(b) b.Text = "Save").PerformClick()
+                    End If
             End Select
         Next
     End Sub
+
+    ''' <summary>
+    ''' Runs the program, sets the screen up, presses the key and answers the save dialog with a
+    ''' fresh file; returns the file's lines (Nothing when none was written).
+    ''' </summary>
+    Public Function PressKey(ByVal key As Integer, ByVal setup As Action(Of Frmプリント範囲.mFrmプリント範囲), Optional ByVal extension As String = ".csv") As String()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "h2162kc_test" & extension)
+        IO.File.Delete(file)
+        RunProgram(Sub(screen)
+                       SaveAs = file
+                       screen.txt日付From.Text = "2026/12/01"
+                       If setup IsNot Nothing Then setup(screen)
+                       screen.CntFP.cntFkey_Down_Chk(key)
+                       LastMessage = screen.CntFP.mcntFPstrMsg
+                   End Sub)
+        If Not IO.File.Exists(file) Then Return Nothing
+        Return IO.File.ReadAllLines(file, Text.Encoding.GetEncoding("Shift_JIS"))
+    End Function
+
+    ''' <summary>The message line after the last key.</summary>
+    Public LastMessage As String
+
+    ''' <summary>The CSV's data rows (from its third line), each by the title row's column names.</summary>
+    Public Function CsvRows(ByVal lines() As String) As List(Of Dictionary(Of String, String))
+        Dim titles() As String = lines(1).Split(","c)
+        Dim rows As New List(Of Dictionary(Of String, String))
+        For Each line As String In lines.Skip(2)
+            Dim cells() As String = line.Split(","c)
+            Assert.Equal(titles.Length, cells.Length)
+            Dim row As New Dictionary(Of String, String)
+            For i As Integer = 0 To titles.Length - 2
+                If Not row.ContainsKey(titles(i)) Then row.Add(titles(i), cells(i))
+            Next
+            rows.Add(row)
+        Next
+        Return rows
+    End Function
 
     ''' <summary>Runs SQL on the test database.</summary>
     Public Sub Sql(ByVal ParamArray statements() As String)
