@@ -52,7 +52,7 @@ Namespace Global.cls共通
             mintStart年日付 = fnc数値(fnc月度開始(dtm年度))
             mintEnd年日付 = fnc数値(fnc月度終了(dtm年度.AddMonths(11)))
 
-            Dim dtm４半 As Date = dtm年度.AddMonths(((dtm月度.Year - dtm年度.Year) * 12 + dtm月度.Month - dtm年度.Month) \ 3 * 3)
+            Dim dtm４半 As Date = dtm年度.AddMonths((((dtm月度.Year - dtm年度.Year) * 12 + dtm月度.Month - dtm年度.Month) \ 3) * 3)
             mintStart４半日付 = fnc数値(fnc月度開始(dtm４半))
             mintEnd４半日付 = fnc数値(fnc月度終了(dtm４半.AddMonths(2)))
             Return True

@@ -49,6 +49,11 @@ Public Class CsvTests
                                        screen.chk1_3.Checked = False
                                    End Sub))
         Assert.Equal({"1/9999/300"}, rows.Select(Function(r) r("店舗") & "/" & r("ﾚｼﾞ番号") & "/" & r("純売上＿総売上＿金額")))
+
+        ' With the title item's flag on, every register of the register master gets its rows.
+        rows = CsvRows(PressKey(8, Sub(screen) gudt項目Data(0).mintFlag = 1))
+        Assert.Equal({"1/1/100", "1/2/0", "1/9999/300", "2/1/0", "2/2/0", "2/9999/0", "/9999/300"},
+                     rows.Select(Function(r) r("店舗") & "/" & r("ﾚｼﾞ番号") & "/" & r("純売上＿総売上＿金額")))
     End Sub
 
     <Fact>
