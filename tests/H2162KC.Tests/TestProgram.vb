@@ -16,6 +16,10 @@ Public Module TestProgram
 
     ''' <summary>Texts of the message boxes the program showed in the last run.</summary>
     Public ReadOnly Messages As New List(Of String)
+    ''' <summary>What the password dialog is answered with.</summary>
+    Public PassWord As String
+    ''' <summary>The settings screens seen open (title and enabled keys), each then closed with F1.</summary>
+    Public ReadOnly SettingsScreens As New List(Of String)
     ''' <summary>The file name the next save dialog answers with (Nothing cancels it).</summary>
     Public SaveAs As String
 
@@ -69,6 +73,7 @@ Public Module TestProgram
     ''' </summary>
     Public Sub ResetProgram()
         Messages.Clear()
+        SettingsScreens.Clear()
         SaveAs = Nothing
         If mcnnMate IsNot Nothing Then mcnnMate.Close()
         mcnnMate = New OracleConnection
@@ -139,6 +144,15 @@ Public Module TestProgram
                 Case "MessageBoxForm"
                     Messages.Add(CStr(frm.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frm)))
                     frm.DialogResult = DialogResult.OK
+                Case "mFrmPassWord"
+                    frm.Controls.OfType(Of TextBox)().First().Text = PassWord
+                    CType(frm.AcceptButton, Button).PerformClick()
+                Case "FrmH2162KC_設定"
+                    Dim settingsForm As FrmH2162KC_設定 = CType(frm, FrmH2162KC_設定)
+                    If settingsForm.Visible And Application.OpenForms.Count > 0 AndAlso Application.OpenForms(Application.OpenForms.Count - 1) Is settingsForm Then
+                        SettingsScreens.Add(settingsForm.CntHP.mcntHP_NAME(0) & "/" & String.Join(",", Enumerable.Range(1, 24).Where(Function(k) settingsForm.CntFP.mcntFPintF_FUNC(k))))
+                        settingsForm.CntFP.cntFkey_Down_Chk(1)
+                    End If
                 Case "DialogForm"
                     Dim buttons As List(Of Button) = frm.Controls.OfType(Of Button)().ToList()
                     If SaveAs Is Nothing Then
