@@ -12,7 +12,7 @@ Public Class RptH2162KC_Out
     Private Const C_頁幅 As Single = 842
     Private Const C_頁高 As Single = 595
     Private Const C_行高 As Single = 9
-    Private Const C_列幅 As Single = 200
+    Private Const C_列幅 As Single = 195
     Private Const C_上端 As Single = 78
 
     Private mpage As Page
@@ -75,7 +75,7 @@ Public Class RptH2162KC_Out
     End Function
 
     Private Sub sub列(ByVal intCol As Integer)
-        msngX = 20 + intCol * (C_列幅 + 10)
+        msngX = 20 + intCol * (C_列幅 + 7)
         msngY = C_上端 - C_行高 * 2
     End Sub
 
@@ -95,7 +95,7 @@ Public Class RptH2162KC_Out
     Private Sub sub行(ByVal str名称 As String, ByVal str回数 As String, ByVal str金額 As String)
         mpage.AddText(msngX, msngY, 100, Trim(str名称), 7)
         If str回数 IsNot Nothing Then mpage.AddText(msngX + 100, msngY, 35, Trim(str回数), 7, StringAlignment.Far)
-        If str金額 IsNot Nothing Then mpage.AddText(msngX + 135, msngY, 65, Trim(str金額), 7, StringAlignment.Far)
+        If str金額 IsNot Nothing Then mpage.AddText(msngX + 135, msngY, C_列幅 - 135, Trim(str金額), 7, StringAlignment.Far)
         msngY += C_行高
     End Sub
 

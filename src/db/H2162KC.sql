@@ -87,6 +87,9 @@ CREATE TABLE MSG (
     MSG     VARCHAR(200) NOT NULL
 );
 
+-- company 1 of the shipped settings: fiscal year from April, closing at month end, one tax rate
+INSERT INTO SYSTM (KAISYA, HAJIME, SIME, MULTITAX, PRINTSEQ) VALUES (1, 4, 0, 0, 0);
+
 -- Oracle's one-row table, for the database date
 CREATE VIEW DUAL AS SELECT 'X'::VARCHAR(1) AS DUMMY;
 

@@ -27,6 +27,15 @@ Namespace GrapeCity.ActiveReports.Viewer.Win
             Controls.Add(Toolbar.ToolStrip)
         End Sub
 
+        ''' <summary>
+        ''' Once its window exists, the viewer has its form repaint, so that the form sizes itself
+        ''' around it before it is shown.
+        ''' </summary>
+        Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+            MyBase.OnHandleCreated(e)
+            If FindForm() IsNot Nothing Then FindForm().Invalidate()
+        End Sub
+
         Public Property Document As SectionDocument
             Get
                 Return mdoc

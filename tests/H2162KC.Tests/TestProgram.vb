@@ -16,6 +16,8 @@ Public Module TestProgram
 
     ''' <summary>Texts of the message boxes the program showed in the last run.</summary>
     Public ReadOnly Messages As New List(Of String)
+    ''' <summary>The pages of the last preview, each as its texts joined by "|".</summary>
+    Public ReadOnly PreviewPages As New List(Of String)
     ''' <summary>What the password dialog is answered with.</summary>
     Public PassWord As String
     ''' <summary>The settings screens seen open (title and enabled keys), each then closed with F1.</summary>
@@ -152,6 +154,13 @@ Public Module TestProgram
                     If settingsForm.Visible And Application.OpenForms.Count > 0 AndAlso Application.OpenForms(Application.OpenForms.Count - 1) Is settingsForm Then
                         SettingsScreens.Add(settingsForm.CntHP.mcntHP_NAME(0) & "/" & String.Join(",", Enumerable.Range(1, 24).Where(Function(k) settingsForm.CntFP.mcntFPintF_FUNC(k))))
                         settingsForm.CntFP.cntFkey_Down_Chk(1)
+                    End If
+                Case "mFrmRptPrint"
+                    Dim viewer = CType(frm, mFrmRptPrint).Viewer1
+                    If gintPrintType = 1 AndAlso viewer.Document IsNot Nothing AndAlso viewer.Document.Pages.Count > 0 Then
+                        PreviewPages.Clear()
+                        PreviewPages.AddRange(viewer.Document.Pages.Select(Function(page) String.Join("|", page.Items.Where(Function(i) i.Text IsNot Nothing).Select(Function(i) i.Text))))
+                        viewer.Toolbar.ToolStrip.Items.Cast(Of ToolStripItem)().First(Function(b) b.Text = "F1 終了").PerformClick()
                     End If
                 Case "DialogForm"
                     Dim buttons As List(Of Button) = frm.Controls.OfType(Of Button)().ToList()
