@@ -100,4 +100,31 @@ Public Class ScreenTests
                        Assert.False(screen.chk1_3.Checked)
                    End Sub)
     End Sub
+
+    <Fact>
+    Public Sub A_definition_file_beside_the_program_replaces_the_built_in_one()
+        WriteSettings(TestSettings())
+        Dim definition As CsvReportForm.XmlData = Nothing
+        OnUi(Sub()
+                 Dim form As New CsvReportForm
+                 CallPrivate(form, "subXML_NoFile")
+                 definition = form.mXml画面定義
+             End Sub)
+        definition.Xmlチェック2 = "Use,1,ＣＳＶ出力単位,222,400,590,062,1,152,024,日計,0,388,024,box2,0,588,024,box3,0,788,024,box4,0,588,024,box5,0,588,024,box6,"
+        definition.Xml店舗 = definition.Xml店舗.Replace("0000000099999", "0000000000500")
+        Dim file As String = IO.Path.Combine(BinDir, "INI", "H2162KC_会計売上詳細表.xml")
+        Using writer As New IO.StreamWriter(file, False, System.Text.Encoding.GetEncoding("Shift_JIS"))
+            Dim serializer As New Xml.Serialization.XmlSerializer(GetType(CsvReportForm.XmlData))
+            serializer.Serialize(writer, definition)
+        End Using
+        Try
+            RunProgram(Sub(screen)
+                           Assert.True(screen.chk2_1.Visible)
+                           Assert.Equal({"日計", "ＣＳＶ出力単位"}, {screen.chk2_1.Text, screen.chk2_1.Parent.Text})
+                           Assert.Equal("500", screen.txt店舗To.Text)
+                       End Sub)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
 End Class
