@@ -538,10 +538,8 @@ Partial Public Class CsvReportForm
         End If
 
         Do While lngDate <= lngLast
-            Dim lngBefore As Long = CLng(Format(CDate(Format(glngSearchFromS_date, "0000/00/00")).AddDays(-1), "yyyyMMdd"))
-            If gblnDailyTabulation = True Then
-                lngBefore = CLng(Format(CDate(Format(lngDate, "0000/00/00")).AddDays(-1), "yyyyMMdd"))
-            End If
+            ' 繰越は、日計ありの時はその日の前日、無しの時は期間の前日の残高
+            Dim lngBefore As Long = CLng(Format(CDate(Format(If(gblnDailyTabulation, lngDate, glngSearchFromS_date), "0000/00/00")).AddDays(-1), "yyyyMMdd"))
 
             Dim strSQL As String = ""
             strSQL = strSQL & " SELECT "
