@@ -96,7 +96,10 @@ Namespace GrapeCity.ActiveReports.Document.Section
                 mintLastPage = Math.Min(PrinterSettings.ToPage - 1, mintLastPage)
             End If
             If mdoc.Pages.Count > 0 Then
-                DefaultPageSettings.Landscape = mdoc.Pages(0).Width > mdoc.Pages(0).Height
+                ' A paper the page's own size (hundredths of an inch), upright: Mono hands CUPS a set Landscape
+                ' as a turn, which it gives every page after the first
+                DefaultPageSettings.Landscape = False
+                DefaultPageSettings.PaperSize = New PaperSize("Custom", CInt(Math.Ceiling(mdoc.Pages(0).Width * 100 / 72)), CInt(Math.Ceiling(mdoc.Pages(0).Height * 100 / 72)))
             End If
             MyBase.OnBeginPrint(e)
         End Sub

@@ -72,7 +72,10 @@ Public Class ReportTests
         Loop
         Threading.Thread.Sleep(1000)
         Dim printed As String = IO.Directory.GetFiles(folder).OrderBy(Function(f) IO.File.GetLastWriteTime(f)).Last()
-        Assert.Contains("会計売上詳細表", PdfText(printed))
+        ' Every page prints whole and upright, as the first does
+        Dim pages() As String = PdfText(printed).Split(ChrW(12)).Where(Function(page) page.Trim() <> "").ToArray()
+        Assert.Equal(5, pages.Length)
+        Assert.All(pages, Sub(page) Assert.Contains("生産性分析", page))
         Assert.Equal("印刷が終了しました。", LastMessage)
         Assert.Contains("mFrmRptPrint,会計売上詳細表即印字 ,文書管理連番 :00000042,担当者 : 1", LogText())
     End Sub
