@@ -291,7 +291,23 @@ Namespace Global.Frmプリント範囲
 
         Private Sub CntFP_cntFkey_Down(ByVal e As Integer) Handles CntFP.cntFkey_Down
             If Fkey(e) Then
+                If e = 13 Then
+                    sub担当者入力()
+                End If
                 RaiseEvent Frmプリント範囲_Out(e)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' 担当者 (シフト F1): 画面定義の担当者の桁数までの数字を入れた時だけ担当者を替え、ヘッダーに出す
+        ''' (取消、Esc、空は元のまま)
+        ''' </summary>
+        Private Sub sub担当者入力()
+            Dim str担当者 As String = InputBox("担当者コードを入力してください。", Trim(gudt項目Data(C_担当者).mstrNoteContents), Format(glngIni担当者, "00000"))
+            If System.Text.RegularExpressions.Regex.IsMatch(str担当者, "^[0-9]{1," & gudt項目Data(C_担当者).mintNnsMaxByte & "}$") Then
+                glngIni担当者 = CLng(str担当者)
+                CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "00000")
+                CntHP.mcntHP_Disp()
             End If
         End Sub
 

@@ -81,6 +81,23 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
+    Public Sub Shift_F1_takes_up_to_five_digits_as_the_operator_for_the_header_and_the_settings()
+        WriteSettings(TestSettings())
+        Dim headers As New List(Of String)
+        RunProgram(Sub(screen)
+                       For Each answer As String In {"123", Nothing, "", "123456", "12a"}
+                           OperatorInput = answer
+                           screen.CntFP.cntFkey_Down_Chk(13)
+                           headers.Add(screen.CntHP.Controls(8).Text)
+                       Next
+                   End Sub)
+        Assert.Equal({"00123", "00123", "00123", "00123", "00123"}, headers)
+        Dim db As New clsCommDB.mclsCommDB With {.mstrPATH = BinDir}
+        Assert.True(db.pfc共通開始(Nothing))
+        Assert.Equal("00123", db.Xml初期設定.Xml担当者)
+    End Sub
+
+    <Fact>
     Public Sub The_store_name_comes_from_the_store_master_of_the_company()
         WriteSettings(TestSettings())
         RunProgram(Sub(screen)

@@ -22,6 +22,8 @@ Public Module TestProgram
     Public PassWord As String
     ''' <summary>The settings screens seen open (title and enabled keys), each then closed with F1.</summary>
     Public ReadOnly SettingsScreens As New List(Of String)
+    ''' <summary>What the operator input box is answered with (Nothing cancels it).</summary>
+    Public OperatorInput As String
     ''' <summary>The file name the next save dialog answers with (Nothing cancels it).</summary>
     Public SaveAs As String
 
@@ -77,6 +79,7 @@ Public Module TestProgram
         Messages.Clear()
         SettingsScreens.Clear()
         SaveAs = Nothing
+        OperatorInput = Nothing
         If mcnnMate IsNot Nothing Then mcnnMate.Close()
         mcnnMate = New OracleConnection
         gobjCommDB = New clsCommDB.mclsCommDB
@@ -161,6 +164,11 @@ Public Module TestProgram
                         PreviewPages.Clear()
                         PreviewPages.AddRange(viewer.Document.Pages.Select(Function(page) String.Join("|", page.Items.Where(Function(i) i.Text IsNot Nothing).Select(Function(i) i.Text))))
                         viewer.Toolbar.ToolStrip.Items.Cast(Of ToolStripItem)().First(Function(b) b.Text = "F1 終了").PerformClick()
+                    End If
+                Case "Form", "VBInputBox"
+                    If frm.Controls.OfType(Of TextBox)().Any() And frm.AcceptButton IsNot Nothing Then
+                        frm.Controls.OfType(Of TextBox)().First().Text = OperatorInput
+                        CType(If(OperatorInput Is Nothing, frm.CancelButton, frm.AcceptButton), Button).PerformClick()
                     End If
                 Case "DialogForm"
                     Dim buttons As List(Of Button) = frm.Controls.OfType(Of Button)().ToList()
