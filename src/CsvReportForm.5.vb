@@ -263,124 +263,124 @@ Partial Public Class CsvReportForm
             End If
 
             '釣損 1 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_1_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_1_KAI").ToString & ","
 
             '釣損 1 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_1_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_1_KIN").ToString & ","
 
             '釣損 2 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_2_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_2_KAI").ToString & ","
 
             '釣損 2 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_2_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_2_KIN").ToString & ","
 
             '釣損 3 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_3_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_3_KAI").ToString & ","
 
             '釣損 3 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_3_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_3_KIN").ToString & ","
 
             '釣損 4 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_4_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_4_KAI").ToString & ","
 
             '釣損 4 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_4_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_4_KIN").ToString & ","
 
             '釣損 5 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_5_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_5_KAI").ToString & ","
 
             '釣損 5 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_5_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_5_KIN").ToString & ","
 
             '釣損 6 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_6_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_6_KAI").ToString & ","
 
             '釣損 6 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_6_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_6_KIN").ToString & ","
 
             '釣損 7 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_7_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_7_KAI").ToString & ","
 
             '釣損 7 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_7_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_7_KIN").ToString & ","
 
             '釣損 8 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_8_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_8_KAI").ToString & ","
 
             '釣損 8 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_8_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_8_KIN").ToString & ","
 
             '釣損 9 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_9_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_9_KAI").ToString & ","
 
             '釣損 9 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_9_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_9_KIN").ToString & ","
 
             '釣損 10 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_10_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_10_KAI").ToString & ","
 
             '釣損 10 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_10_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_10_KIN").ToString & ","
 
             '釣損 11 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_11_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_11_KAI").ToString & ","
 
             '釣損 11 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_11_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_11_KIN").ToString & ","
 
             '釣損 12 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_12_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_12_KAI").ToString & ","
 
             '釣損 12 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_12_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_12_KIN").ToString & ","
 
             '釣損 13 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_13_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_13_KAI").ToString & ","
 
             '釣損 13 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_13_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_13_KIN").ToString & ","
 
             '釣損 14 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_14_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_14_KAI").ToString & ","
 
             '釣損 14 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_14_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_14_KIN").ToString & ","
 
             '釣損 15 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_15_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_15_KAI").ToString & ","
 
             '釣損 15 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_15_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_15_KIN").ToString & ","
 
             '釣損 16 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_16_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_16_KAI").ToString & ","
 
             '釣損 16 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_16_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_16_KIN").ToString & ","
 
             '釣損 17 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_17_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_17_KAI").ToString & ","
 
             '釣損 17 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_17_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_17_KIN").ToString & ","
 
             '釣損 18 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_18_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_18_KAI").ToString & ","
 
             '釣損 18 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_18_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_18_KIN").ToString & ","
 
             '釣損 19 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_19_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_19_KAI").ToString & ","
 
             '釣損 19 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_19_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_19_KIN").ToString & ","
 
             '釣損 20 件数
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_20_KAI").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_20_KAI").ToString & ","
 
             '釣損 20 金額
-            strOUTdata = strOUTdata & dtrMAIN.Item("TENA_20_KIN").ToString & ","
+            strOUTdata = strOUTdata & dtrMAIN.Item("TEN_20_KIN").ToString & ","
 
             '釣損 1 件数
             strOUTdata = strOUTdata & dtrMAIN.Item("TENA_1_KAI").ToString & ","

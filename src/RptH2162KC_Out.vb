@@ -163,8 +163,8 @@ Public Class RptH2162KC_Out
         Dim decKIN As Decimal = 0
         sub見出し(udtA.mstrHeaderNm11, udtA.mstrHeaderNm12, udtA.mstrHeaderNm13, udtA.mstrHeaderNm14)
         For i As Integer = 1 To 20
-            sub行(strTen(i - 1), fnc数(row, "TENA_" & i & "_KAI"), fnc数(row, "TENA_" & i & "_KIN"))
-            decKIN += CDec(row("TENA_" & i & "_KIN"))
+            sub行(strTen(i - 1), fnc数(row, "TEN_" & i & "_KAI"), fnc数(row, "TEN_" & i & "_KIN"))
+            decKIN += CDec(row("TEN_" & i & "_KIN"))
         Next
         sub行(udtA.mstrHeaderNm15, Nothing, fnc数(decKIN))
 

@@ -76,7 +76,7 @@ Public Class CsvTests
             Urtzt("S_DATE, TENPO, REGNO, KUBN, DKUBN, DATA1, DATA2, DATA8, DATA10", "20261201, 1, 1, 1, 3, 500, 0, 0, 1"),
             "INSERT INTO MUTND (KAISYA, S_DATE, TENPO, REGNO, TEN_CD, GIFT_CNT, AMOUNT) VALUES (1, 20261201, 1, 1, 1, 1, 200)")
         Dim row = Find(CsvRows(PressKey(8, Nothing)), "1", "1")
-        Assert.Equal({"2", "1000", "1", "500"}, {row("テンダー＿テ1＿回数"), row("テンダー＿テ1＿金額"), row("テンダー＿テ3＿回数"), row("テンダー＿テ3＿金額")})
+        Assert.Equal({"1", "800", "1", "500"}, {row("テンダー＿テ1＿回数"), row("テンダー＿テ1＿金額"), row("テンダー＿テ3＿回数"), row("テンダー＿テ3＿金額")})
         Assert.Equal({"2", "1000"}, {row("その他在高＿テ1＿枚数"), row("その他在高＿テ1＿金額")})
         Assert.Equal("200", row("現金在高＿前受金（現金）＿金額"))
     End Sub

@@ -25,13 +25,15 @@ Public Class ReportTests
     <Fact>
     Public Sub F5_previews_a_page_per_row_with_the_figures_under_the_titles_and_the_page_total()
         WriteSettings(TestSettings())
+        Sql("INSERT INTO MUTND (KAISYA, S_DATE, TENPO, REGNO, TEN_CD, GIFT_CNT, AMOUNT) VALUES (1, 20261201, 1, 1, 1, 1, 200)")
         Assert.Null(PressKey(5, Nothing))
         Assert.Equal(5, PreviewPages.Count)
         Dim first() As String = PreviewPages(0).Split("|"c)
         Assert.Equal({"会計売上詳細表", "期間 : 2026/12/01 ～ 2026/12/01", "店舗 : 00001 本店", "レジ : 0001 レジ1"}, first.Take(4))
         Assert.Contains("1 / 5", first)
         Assert.Equal({"総売上", "1", "1,100"}, first.SkipWhile(Function(t) t <> "総売上").Take(3))
-        Assert.Equal({"現金", "1", "1,100"}, first.SkipWhile(Function(t) t <> "現金").Take(3))
+        ' Tender 1 under the tender titles, and with the voucher table under the other holdings.
+        Assert.Equal({"現金/1/1,100", "現金/2/1,300"}, first.Select(Function(t, i) String.Join("/", first.Skip(i).Take(3))).Where(Function(t) t.StartsWith("現金/")))
         Dim store2() As String = PreviewPages(3).Split("|"c)
         Assert.Equal({"店舗 : 00002 駅前店", "レジ : 店舗合計"}, store2.Skip(2).Take(2))
         Assert.Equal({"両替入金", "1", "5,000"}, store2.SkipWhile(Function(t) t <> "両替入金").Take(3))
