@@ -423,14 +423,13 @@ Partial Public Class CsvReportForm
             End If
 
 
-        End If
+            If FncDATA_Get(strSQL, gdtbWorkT) = True Then
+                Call subdtbDataT_To_dtbMain_Syori()
+            Else
+                FncTaxFree_Data_Get = False
+                Exit Function
+            End If
 
-
-        If FncDATA_Get(strSQL, gdtbWorkT) = True Then
-            Call subdtbDataT_To_dtbMain_Syori()
-        Else
-            FncTaxFree_Data_Get = False
-            Exit Function
         End If
 
     End Function

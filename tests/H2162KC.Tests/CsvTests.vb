@@ -126,6 +126,9 @@ Public Class CsvTests
         Assert.EndsWith(",免税取引回数,免税対象金額,免税金額,", lines(1))
         Dim row = Find(CsvRows(lines), "1", "1")
         Assert.Equal({"1", "500", "50"}, {row("免税取引回数"), row("免税対象金額"), row("免税金額")})
+        ' With the switch off, the tax-free fetch runs no query and succeeds.
+        gintTaxFree = 0
+        OnUi(Sub() Assert.Equal(True, CallPrivate(New CsvReportForm, "FncTaxFree_Data_Get")))
     End Sub
 
     <Fact>
