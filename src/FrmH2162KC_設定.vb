@@ -13,7 +13,7 @@ Public Class FrmH2162KC_設定
     ''' The password check runs last, after the panels are drawn, so the form is already visible
     ''' when it may close.
     ''' </summary>
-    Private Sub FrmMT2401_設定_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    Private Sub FrmH2162KC_設定_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
 
         CntHP.mcntHP_Init()
 
@@ -51,7 +51,7 @@ Public Class FrmH2162KC_設定
 
     End Sub
 
-    Private Sub FrmMT2401_設定_KeyDown(ByVal sender As Object,
+    Private Sub FrmH2162KC_設定_KeyDown(ByVal sender As Object,
                                        ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
         Select Case e.KeyCode
