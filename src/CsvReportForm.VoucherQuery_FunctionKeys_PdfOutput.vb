@@ -150,9 +150,9 @@ Partial Public Class CsvReportForm
 
 
     ''' <summary>
-    ''' e is the function key number from the key panel: 17 opens settings, 1 closes, 5 prints, 6
-    ''' previews, 7 writes PDF, 8 writes CSV. Other values only run the panel reset and radio read
-    ''' above.
+    ''' e is the function key number from the key panel: 17 opens settings, 1 closes, 5 previews,
+    ''' 6 prints directly, 7 writes PDF, 8 writes CSV. Other values only run the panel reset and
+    ''' radio read above.
     ''' </summary>
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
 
@@ -187,18 +187,18 @@ Partial Public Class CsvReportForm
             End If
 
             Select Case e
-                Case 17
+                Case C_F設定
                     '印刷設定
                     clsFrmSetting = New FrmH2162KC_設定
                     clsFrmSetting.ShowDialog()
                     clsFrmSetting = Nothing
                     .CntFP.cntsubFP_Disp(1)
-                Case 1      ' 終了処理
+                Case C_F終了      ' 終了処理
                     ' Copied from the range form before both forms close.
                     glngIni担当者 = .glngIni担当者
                     .Close()
                     Me.Close()
-                Case 5 'プリント/内容再表示
+                Case C_F印刷 'プレビュー
 
                     If fnc実行条件チェック(e) = True Then
                         Call subプリント実行処理()
@@ -215,7 +215,7 @@ Partial Public Class CsvReportForm
 
                     End If
 
-                Case 6 'プレビュー
+                Case C_F即印刷 '即印字
                     If fnc実行条件チェック(e) = True Then
                         Call subプリント実行処理()
                         If mdecRec_Cnt > 0 Then
@@ -239,7 +239,7 @@ Partial Public Class CsvReportForm
                             gFrmプリント範囲.CntFP.Refresh()
                         End If
                     End If
-                Case 7 'ＰＤＦ書出し
+                Case C_FＰＤＦ 'ＰＤＦ書出し
 
                     If fnc実行条件チェック(e) = True Then
                         Call subプリント実行処理()
@@ -269,7 +269,7 @@ Partial Public Class CsvReportForm
                         End If
                     End If
 
-                Case 8 ' ＣＳＶ書出し
+                Case C_FＣＳＶ ' ＣＳＶ書出し
 
                     If fnc実行条件チェック(e) = True Then
 
@@ -296,7 +296,7 @@ Partial Public Class CsvReportForm
     ''' <summary>
     ''' Checks run in order, and the first failure shows a message and returns False. The order is
     ''' the range form's error flag, then none of chk1_1 to chk1_3 checked, then chk2_1 checked for
-    ''' anything but CSV (e = 8).
+    ''' anything but CSV (C_FＣＳＶ).
     ''' </summary>
     Private Function fnc実行条件チェック(ByVal e As Integer) As Boolean
         Dim blnChek As Boolean
@@ -321,7 +321,7 @@ Partial Public Class CsvReportForm
                 blnChek = False
                 fnc実行条件チェック = blnChek
                 Exit Function
-            ElseIf .chk2_1.Checked = True And e <> 8 Then
+            ElseIf .chk2_1.Checked = True And e <> C_FＣＳＶ Then
                 If gobjCommDB.FncGET_MSG(17, 17) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = "ＣＳＶ出力以外でＣＳＶ出力単位のチェックが入っています。"
                 End If

@@ -376,48 +376,48 @@ Partial Public Class CsvReportForm
             ' Flags set here are copied to Fkey by the loop below before the bar is drawn; F3 and
             ' keys 13 and 17 start disabled.
             .CntFP.mcntFPintF_FUNC(0) = True  'Function key
-            .CntFP.mcntFPintF_FUNC(1) = True  'Function key
-            .CntFP.mcntFPstrL_NAME(1) = "F1"
-            .CntFP.mcntFPstrB_NAME(1) = "終了"
-            .CntFP.mcntFPcolBColor(1) = Color.LightCoral
-            .CntFP.mcntFPcolFColor(1) = Color.Black
-            .CntFP.mcntFPintF_FUNC(3) = False
-            .CntFP.mcntFPstrL_NAME(3) = "F3"
-            .CntFP.mcntFPstrB_NAME(3) = "中止"
-            .CntFP.mcntFPcolBColor(3) = Color.LightPink
-            .CntFP.mcntFPcolFColor(3) = Color.Red
+            .CntFP.mcntFPintF_FUNC(C_F終了) = True  'Function key
+            .CntFP.mcntFPstrL_NAME(C_F終了) = "F1"
+            .CntFP.mcntFPstrB_NAME(C_F終了) = "終了"
+            .CntFP.mcntFPcolBColor(C_F終了) = Color.LightCoral
+            .CntFP.mcntFPcolFColor(C_F終了) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F中止) = False
+            .CntFP.mcntFPstrL_NAME(C_F中止) = "F3"
+            .CntFP.mcntFPstrB_NAME(C_F中止) = "中止"
+            .CntFP.mcntFPcolBColor(C_F中止) = Color.LightPink
+            .CntFP.mcntFPcolFColor(C_F中止) = Color.Red
 
-            .CntFP.mcntFPintF_FUNC(5) = True
-            .CntFP.mcntFPstrL_NAME(5) = "F5"
-            .CntFP.mcntFPstrB_NAME(5) = "表示"
-            .CntFP.mcntFPcolBColor(5) = gcolB表示
-            .CntFP.mcntFPcolFColor(5) = gcolF表示
-            .CntFP.mcntFPintF_FUNC(6) = True   'Function key
-            .CntFP.mcntFPstrL_NAME(6) = "F6"
-            .CntFP.mcntFPstrB_NAME(6) = "即印字"
-            .CntFP.mcntFPcolBColor(6) = gcolB即印字
-            .CntFP.mcntFPcolFColor(6) = gcolF即印字
-            .CntFP.mcntFPintF_FUNC(7) = True   'Function key
-            .CntFP.mcntFPstrL_NAME(7) = "F7"
-            .CntFP.mcntFPstrB_NAME(7) = "ＰＤＦ"
-            .CntFP.mcntFPcolBColor(7) = gcolBＰＤＦ
-            .CntFP.mcntFPcolFColor(7) = gcolFＰＤＦ
-            .CntFP.mcntFPintF_FUNC(8) = True   'Function key
-            .CntFP.mcntFPstrL_NAME(8) = "F8"
-            .CntFP.mcntFPstrB_NAME(8) = "ＣＳＶ"
-            .CntFP.mcntFPcolBColor(8) = gcolBＣＳＶ
-            .CntFP.mcntFPcolFColor(8) = gcolFＣＳＶ
-            .CntFP.mcntFPintF_FUNC(13) = False   'Function key
-            .CntFP.mcntFPstrL_NAME(13) = "F1 "
-            .CntFP.mcntFPstrB_NAME(13) = "担当者"
-            .CntFP.mcntFPcolBColor(13) = Color.LightGray
-            .CntFP.mcntFPcolFColor(13) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F印刷) = True
+            .CntFP.mcntFPstrL_NAME(C_F印刷) = "F5"
+            .CntFP.mcntFPstrB_NAME(C_F印刷) = "表示"
+            .CntFP.mcntFPcolBColor(C_F印刷) = gcolB表示
+            .CntFP.mcntFPcolFColor(C_F印刷) = gcolF表示
+            .CntFP.mcntFPintF_FUNC(C_F即印刷) = True   'Function key
+            .CntFP.mcntFPstrL_NAME(C_F即印刷) = "F6"
+            .CntFP.mcntFPstrB_NAME(C_F即印刷) = "即印字"
+            .CntFP.mcntFPcolBColor(C_F即印刷) = gcolB即印字
+            .CntFP.mcntFPcolFColor(C_F即印刷) = gcolF即印字
+            .CntFP.mcntFPintF_FUNC(C_FＰＤＦ) = True   'Function key
+            .CntFP.mcntFPstrL_NAME(C_FＰＤＦ) = "F7"
+            .CntFP.mcntFPstrB_NAME(C_FＰＤＦ) = "ＰＤＦ"
+            .CntFP.mcntFPcolBColor(C_FＰＤＦ) = gcolBＰＤＦ
+            .CntFP.mcntFPcolFColor(C_FＰＤＦ) = gcolFＰＤＦ
+            .CntFP.mcntFPintF_FUNC(C_FＣＳＶ) = True   'Function key
+            .CntFP.mcntFPstrL_NAME(C_FＣＳＶ) = "F8"
+            .CntFP.mcntFPstrB_NAME(C_FＣＳＶ) = "ＣＳＶ"
+            .CntFP.mcntFPcolBColor(C_FＣＳＶ) = gcolBＣＳＶ
+            .CntFP.mcntFPcolFColor(C_FＣＳＶ) = gcolFＣＳＶ
+            .CntFP.mcntFPintF_FUNC(C_F担当) = False   'Function key
+            .CntFP.mcntFPstrL_NAME(C_F担当) = "F1 "
+            .CntFP.mcntFPstrB_NAME(C_F担当) = "担当者"
+            .CntFP.mcntFPcolBColor(C_F担当) = Color.LightGray
+            .CntFP.mcntFPcolFColor(C_F担当) = Color.Black
 
-            .CntFP.mcntFPintF_FUNC(17) = False   'Function key
-            .CntFP.mcntFPstrL_NAME(17) = "F5 "
-            .CntFP.mcntFPstrB_NAME(17) = "設定"
-            .CntFP.mcntFPcolBColor(17) = Color.LightGray
-            .CntFP.mcntFPcolFColor(17) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F設定) = False   'Function key
+            .CntFP.mcntFPstrL_NAME(C_F設定) = "F5 "
+            .CntFP.mcntFPstrB_NAME(C_F設定) = "設定"
+            .CntFP.mcntFPcolBColor(C_F設定) = Color.LightGray
+            .CntFP.mcntFPcolFColor(C_F設定) = Color.Black
 
             ' Fkey and mcntFPintF_FUNC must hold indexes up to 24.
             For intLoopCnt = 1 To 24
@@ -431,14 +431,14 @@ Partial Public Class CsvReportForm
             .CntHP.mcntHP_Disp()
 
             ' Enables these keys after the first draw, overriding the False flags set above.
-            .Fkey(1) = True
-            .Fkey(3) = True
-            .Fkey(5) = True
-            .Fkey(6) = True
-            .Fkey(7) = True
-            .Fkey(8) = True
-            .Fkey(13) = True
-            .Fkey(17) = True
+            .Fkey(C_F終了) = True
+            .Fkey(C_F中止) = True
+            .Fkey(C_F印刷) = True
+            .Fkey(C_F即印刷) = True
+            .Fkey(C_FＰＤＦ) = True
+            .Fkey(C_FＣＳＶ) = True
+            .Fkey(C_F担当) = True
+            .Fkey(C_F設定) = True
 
             Call .subFkey_Function()
             ' Unless the processing store is 99999, the third box of check item 1 is cleared.

@@ -291,7 +291,7 @@ Namespace Global.Frmプリント範囲
 
         Private Sub CntFP_cntFkey_Down(ByVal e As Integer) Handles CntFP.cntFkey_Down
             If Fkey(e) Then
-                If e = 13 Then
+                If e = C_F担当 Then
                     sub担当者入力()
                 End If
                 RaiseEvent Frmプリント範囲_Out(e)
