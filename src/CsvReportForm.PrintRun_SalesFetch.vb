@@ -26,7 +26,6 @@ Partial Public Class CsvReportForm
 
         With gFrmプリント範囲
 
-            ''↓↓STEP.3↓↓
             .CntFP.mcntFPintPbar(0) = 6
             ' Index 0 holds the number of stages (6) and index 1 the current one. Index 1 moves
             ' from 1 to 6 below and goes back to 0 when nothing is found.
@@ -42,7 +41,6 @@ Partial Public Class CsvReportForm
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                 gFrmプリント範囲.Refresh()
             End With
-            ''↑↑STEP.3↑↑
 
             gblnItemRegno = gFrmプリント範囲.chk1_1.Checked
             gblnItemTenpo = gFrmプリント範囲.chk1_2.Checked
@@ -235,10 +233,8 @@ Partial Public Class CsvReportForm
             End Select
 
             If blnPrn = True Then
-                ''↓↓STEP.4↓↓
                 .CntFP.mcntFPintPbar(1) = 2
                 .CntFP.cntsubFP_Disp(6)
-                ''↑↑STEP.4↑↑
 
                 '売上データ取得
                 blnPrn = FncUriage_Data_Get()           'データ取得
@@ -248,7 +244,6 @@ Partial Public Class CsvReportForm
                 End If
             End If
 
-            ''↓↓STEP.5↓↓～
             If blnPrn = True Then
                 .CntFP.mcntFPintPbar(1) = 3
                 .CntFP.cntsubFP_Disp(6)
@@ -299,7 +294,6 @@ Partial Public Class CsvReportForm
                 ' gdtbMain is replaced by the sorted copy. Code that still holds the old table
                 ' object sees an empty table.
                 gdtbMain.Clear()
-                ''↑↑STEP.5↑↑
 
                 gdtbMain = dtbDataTable
 

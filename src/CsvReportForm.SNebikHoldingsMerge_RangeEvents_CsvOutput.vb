@@ -433,7 +433,6 @@ Partial Public Class CsvReportForm
 
 
     Public Sub gFrmプリント範囲_TxtIn(ByVal e As Integer)
-        Dim index As Integer = e
     End Sub
     Private Sub gFrmプリント範囲_ShownGo()
 
@@ -451,9 +450,6 @@ Partial Public Class CsvReportForm
     End Sub
 
     Public Sub gFrmプリント範囲_TxtChg(ByVal e As Integer)
-        With gFrmプリント範囲
-            Dim index As Integer = e
-        End With
     End Sub
     Public Sub gFrmプリント範囲_Lost(ByVal e As Integer)
         If gFrmプリント範囲 Is Nothing Then
@@ -461,9 +457,6 @@ Partial Public Class CsvReportForm
         End If
 
         With gFrmプリント範囲
-            If Not .mblnChk_Cancel Then
-                Dim index As Integer = e
-            End If
             ' The cancel flag is cleared on every call, so it holds back only one lost-focus
             ' event.
             .mblnChk_Cancel = False
