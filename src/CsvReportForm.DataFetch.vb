@@ -170,7 +170,7 @@ Partial Public Class CsvReportForm
         FncMultiTax_Data_Get = True
 
         Dim strSQL As String = ""
-        Dim gdtbWorkS As DataTable
+        Dim dtbWorkS As DataTable
         Dim bolret As Boolean
 
         strSQL = ""
@@ -206,31 +206,31 @@ Partial Public Class CsvReportForm
 
         ' A new local table is used for each call, so rate rows from earlier calls are not carried
         ' over. Totals add up only in gdtbTaxDataTable.
-        gdtbWorkS = New DataTable
+        dtbWorkS = New DataTable
 
-        bolret = FncDATA_Get(strSQL, gdtbWorkS)
+        bolret = FncDATA_Get(strSQL, dtbWorkS)
         If bolret = False Then
             FncMultiTax_Data_Get = False
             Exit Function
         End If
 
-        Dim gintTenpo As Integer
-        Dim gintRegno As Integer
-        Dim lngSekio_No As Integer
+        Dim intTenpo As Integer
+        Dim intRegno As Integer
+        Dim intSdate As Integer
 
         '取得データから今回発生した消費税率の数だけレコードを作成
-        For Each r As DataRow In gdtbWorkS.Rows
-            gintTenpo = CInt(r("GTENPO"))
-            gintRegno = CInt(r("GREGNO"))
+        For Each r As DataRow In dtbWorkS.Rows
+            intTenpo = CInt(r("GTENPO"))
+            intRegno = CInt(r("GREGNO"))
 
             If gblnDailyTabulation = True Then
-                lngSekio_No = CInt(r("GSDATE"))
-                If gblnItemRegno = True Then Call DataU2TaxDtDaily(lngSekio_No, gintTenpo, gintRegno, r)
-                If gblnItemTenpo = True Then Call DataU2TaxDtDaily(lngSekio_No, gintTenpo, 9999, r)
-                If gblnAllTenpo = True Then Call DataU2TaxDtDaily(lngSekio_No, 99999, 9999, r)
+                intSdate = CInt(r("GSDATE"))
+                If gblnItemRegno = True Then Call DataU2TaxDtDaily(intSdate, intTenpo, intRegno, r)
+                If gblnItemTenpo = True Then Call DataU2TaxDtDaily(intSdate, intTenpo, 9999, r)
+                If gblnAllTenpo = True Then Call DataU2TaxDtDaily(intSdate, 99999, 9999, r)
             Else
-                If gblnItemRegno = True Then Call DataU2TaxDt(gintTenpo, gintRegno, r)
-                If gblnItemTenpo = True Then Call DataU2TaxDt(gintTenpo, 9999, r)
+                If gblnItemRegno = True Then Call DataU2TaxDt(intTenpo, intRegno, r)
+                If gblnItemTenpo = True Then Call DataU2TaxDt(intTenpo, 9999, r)
                 If gblnAllTenpo = True Then Call DataU2TaxDt(99999, 9999, r)
             End If
         Next
