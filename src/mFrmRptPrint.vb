@@ -35,7 +35,7 @@ Partial Public Class mFrmRptPrint
 
     End Sub
 
-    Private Sub mFrmRptPrint_get_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub mFrmRptPrint_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Call gobjCommDB.pfcGetSysdate()                                       'システム日付取得
         Call gobjCommDB.pfcGetRrinrSEQ_999()                                  '文書管理連番取得
@@ -61,13 +61,13 @@ Partial Public Class mFrmRptPrint
                                  ",担当者 : " & Format(gFrmプリント範囲.glngIni担当者, "####0"))
 
             Case 2
-                Dim mrptTaxData As New RptH2162KC_Out
+                Dim rpt会計売上詳細表 As New RptH2162KC_Out
                 Dim mblnPtn As Boolean
                 Dim printerName2 As String
 
                 mblnPtn = False
 
-                Me.Viewer1.Document = mrptTaxData.Document
+                Me.Viewer1.Document = rpt会計売上詳細表.Document
 
                 ' A non-blank gstrPrinterNm replaces the saved printer in the shared module, so
                 ' the choice also holds for later prints in this process.
@@ -78,26 +78,26 @@ Partial Public Class mFrmRptPrint
 
                 ' An empty name or "NON" means no saved printer, so the dialog is shown.
                 If (gstrIniプリンター = "" Or gstrIniプリンター = "NON") Then
-                    mrptTaxData.Run(False)
+                    rpt会計売上詳細表.Run(False)
                     '用紙選択ダイアログが表示
-                    PrintExtension.Print(mrptTaxData.Document, True, True, False)
+                    PrintExtension.Print(rpt会計売上詳細表.Document, True, True, False)
                 Else
                     ' The saved printer is used only when its name equals an installed printer's
                     ' name; otherwise mblnPtn stays False and the dialog path below runs.
                     For Each printerName2 In PrinterSettings.InstalledPrinters()
                         If printerName2 = gstrIniプリンター Then                '印刷先のプリンタ＝前回前回のプリンタ
-                            mrptTaxData.Document.Printer.PrinterName = gstrIniプリンター
-                            mrptTaxData.Run(False)
+                            rpt会計売上詳細表.Document.Printer.PrinterName = gstrIniプリンター
+                            rpt会計売上詳細表.Run(False)
                             '用紙選択ダイアログが非表示
-                            PrintExtension.Print(mrptTaxData.Document, False, False, False)
+                            PrintExtension.Print(rpt会計売上詳細表.Document, False, False, False)
                             mblnPtn = True
                             Exit For
                         End If
                     Next
                     If mblnPtn = False Then
-                        mrptTaxData.Run(False)
+                        rpt会計売上詳細表.Run(False)
                         '用紙選択ダイアログが表示
-                        PrintExtension.Print(mrptTaxData.Document, True, True, False)
+                        PrintExtension.Print(rpt会計売上詳細表.Document, True, True, False)
                     End If
                 End If
 
@@ -113,16 +113,16 @@ Partial Public Class mFrmRptPrint
                                       ",担当者 : " & Format(gFrmプリント範囲.glngIni担当者, "####0"))
             Case 3
                 'ActiveReportオブジェクトの生成
-                Dim mrptTaxData As New RptH2162KC_Out
+                Dim rpt会計売上詳細表 As New RptH2162KC_Out
 
                 'Viewerと関連付け
-                Viewer1.Document = mrptTaxData.Document
+                Viewer1.Document = rpt会計売上詳細表.Document
 
                 'レポートの作成
-                mrptTaxData.Run()
+                rpt会計売上詳細表.Run()
 
                 'PDFエクスポート
-                PdfExport1.Export(mrptTaxData.Document, gobjCommDB.mstrCSV_Write_File_Name)
+                PdfExport1.Export(rpt会計売上詳細表.Document, gobjCommDB.mstrCSV_Write_File_Name)
 
                 'プレビュー画面を閉じる
                 Me.Close()
@@ -144,16 +144,16 @@ Partial Public Class mFrmRptPrint
 
     Private Sub subCreateRun()
 
-        Dim mrptTaxData As New RptH2162KC_Out
+        Dim rpt会計売上詳細表 As New RptH2162KC_Out
 
-        Me.Viewer1.Document = mrptTaxData.Document
+        Me.Viewer1.Document = rpt会計売上詳細表.Document
 
         ' Only a gintIniTotalPage of exactly 1 passes True to Run; every other value uses the
         ' default call.
         If gintIniTotalPage = 1 Then
-            mrptTaxData.Run(True)
+            rpt会計売上詳細表.Run(True)
         Else
-            mrptTaxData.Run()
+            rpt会計売上詳細表.Run()
         End If
     End Sub
 
@@ -161,7 +161,7 @@ Partial Public Class mFrmRptPrint
     ''' Shown fires once per form instance, so the two toolbar buttons are added once; print is
     ''' added first so it sits before close.
     ''' </summary>
-    Private Sub rptmFrmRptPrint_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         With Me
             .StartPosition = FormStartPosition.CenterScreen
             .MaximizeBox = False
