@@ -171,52 +171,52 @@ Partial Public Class CsvReportForm
         strCSV = strCSV & "生産性分析＿税抜売上,生産性分析＿売上点数,生産性分析＿客数,生産性分析＿客単価,生産性分析＿平均単価,"
 
         '帳票オプション ----------------------------------------------------------------------------------------------- START
-        strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(4).mstrHeaderNm7 & ","
+        strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm7 & ","
         ' These header-option labels join names from entry 4 with a half-width "_". The fixed
         ' labels above use the full-width "＿". Nm5 prefixes Nm7, Nm8, Nm9, Nm10 and Nm12. Nm6
         ' below prefixes Nm7, Nm10, Nm11 and Nm12.
-        strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(4).mstrHeaderNm8 & ","
-        strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(4).mstrHeaderNm9 & ","
-        strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(4).mstrHeaderNm10 & ","
-        strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(4).mstrHeaderNm12 & ","
+        strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm8 & ","
+        strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm9 & ","
+        strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm10 & ","
+        strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm5 & "_" & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm12 & ","
 
-        strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm6 & "_" & gudt帳票ヘッダー項目Data(4).mstrHeaderNm7 & ","
-        strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm6 & "_" & gudt帳票ヘッダー項目Data(4).mstrHeaderNm10 & ","
-        strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm6 & "_" & gudt帳票ヘッダー項目Data(4).mstrHeaderNm11 & ","
-        strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm6 & "_" & gudt帳票ヘッダー項目Data(4).mstrHeaderNm12 & ","
+        strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm6 & "_" & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm7 & ","
+        strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm6 & "_" & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm10 & ","
+        strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm6 & "_" & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm11 & ","
+        strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm6 & "_" & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm12 & ","
 
         ' When the option is 1, eight columns are added: a count and an amount for each of
         ' four names. In VB, comparing with "" is also true for Nothing, so an unset name
         ' falls back to the fixed label. A name of spaces only is not trimmed here and is used
         ' as it is.
         If gintIni取消中止 = 1 Then
-            If gudt帳票ヘッダー項目Data(4).mstrHeaderNm1 = "" Then
+            If gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm1 = "" Then
                 strCSV = strCSV & "中止(売上)_回数,"
                 strCSV = strCSV & "中止(売上)_金額,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm1 & "_回数,"
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm1 & "_金額,"
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm1 & "_回数,"
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm1 & "_金額,"
             End If
-            If gudt帳票ヘッダー項目Data(4).mstrHeaderNm2 = "" Then
+            If gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm2 = "" Then
                 strCSV = strCSV & "中止(返品)_回数,"
                 strCSV = strCSV & "中止(返品)_金額,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm2 & "_回数,"
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm2 & "_金額,"
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm2 & "_回数,"
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm2 & "_金額,"
             End If
-            If gudt帳票ヘッダー項目Data(4).mstrHeaderNm3 = "" Then
+            If gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm3 = "" Then
                 strCSV = strCSV & "取消(売上)_回数,"
                 strCSV = strCSV & "取消(売上)_金額,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm3 & "_回数,"
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm3 & "_金額,"
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm3 & "_回数,"
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm3 & "_金額,"
             End If
-            If gudt帳票ヘッダー項目Data(4).mstrHeaderNm4 = "" Then
+            If gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm4 = "" Then
                 strCSV = strCSV & "取消(返品)_回数,"
                 strCSV = strCSV & "取消(返品)_金額,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm4 & "_回数,"
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(4).mstrHeaderNm4 & "_金額,"
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm4 & "_回数,"
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー4).mstrHeaderNm4 & "_金額,"
             End If
         End If
         '帳票オプション -----------------------------------------------------------------------------------------------  End
@@ -226,22 +226,22 @@ Partial Public Class CsvReportForm
             ' Trim turns Nothing into an empty string, and comparing a string with Nothing is
             ' treated as comparing it with "". So a blank, whitespace-only or unset name falls
             ' back to the fixed label. A name that is set is written untrimmed.
-            If Trim(gudt帳票ヘッダー項目Data(3).mstrHeaderNm14) = Nothing Then
+            If Trim(gudt帳票ヘッダー項目Data(C_ヘッダー3).mstrHeaderNm14) = Nothing Then
                 strCSV = strCSV & "免税取引回数,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(3).mstrHeaderNm14 & ","
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー3).mstrHeaderNm14 & ","
             End If
 
-            If Trim(gudt帳票ヘッダー項目Data(3).mstrHeaderNm15) = Nothing Then
+            If Trim(gudt帳票ヘッダー項目Data(C_ヘッダー3).mstrHeaderNm15) = Nothing Then
                 strCSV = strCSV & "免税対象金額,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(3).mstrHeaderNm15 & ","
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー3).mstrHeaderNm15 & ","
             End If
 
-            If Trim(gudt帳票ヘッダー項目Data(3).mstrHeaderNm16) = Nothing Then
+            If Trim(gudt帳票ヘッダー項目Data(C_ヘッダー3).mstrHeaderNm16) = Nothing Then
                 strCSV = strCSV & "免税金額,"
             Else
-                strCSV = strCSV & gudt帳票ヘッダー項目Data(3).mstrHeaderNm16 & ","
+                strCSV = strCSV & gudt帳票ヘッダー項目Data(C_ヘッダー3).mstrHeaderNm16 & ","
             End If
 
 

@@ -603,7 +603,7 @@ Partial Public Class CsvReportForm
         strWHERE = " WHERE A.KAISYA = " & gintIni会社
 
         '"0" =未設定
-        If gudt項目Data(1).mintFlag = 1 Then
+        If gudt項目Data(C_店舗).mintFlag = 1 Then
             ' When the configured store is 99999, the range on screen is used. Any other value
             ' fixes both ends to that store, whatever was entered.
             If gintIni処理店舗 = 99999 Then
@@ -632,7 +632,7 @@ Partial Public Class CsvReportForm
         End If
 
         'レジ
-        If gudt項目Data(15).mintFlag = 1 Then
+        If gudt項目Data(C_レジ).mintFlag = 1 Then
             glngSearchFromRegno = gFrmプリント範囲.txtレジFrom.Text
             glngSearchToRegno = gFrmプリント範囲.txtレジTo.Text
             If glngSearchFromRegno = 0 And glngSearchToRegno = 9999 Then

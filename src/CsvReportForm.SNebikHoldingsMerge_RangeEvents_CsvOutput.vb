@@ -442,7 +442,7 @@ Partial Public Class CsvReportForm
             Exit Sub
         End If
         '年月Fromにフォーカスセット
-        gFrmプリント範囲.gudt項目Data(1).mintToTxtFlag = 0
+        gFrmプリント範囲.gudt項目Data(C_店舗).mintToTxtFlag = 0
         gFrmプリント範囲.txt年月From.SelectAll()
     End Sub
     Public Sub gFrmプリント範囲_Disp_New_Go()

@@ -154,72 +154,72 @@ Partial Public Class CsvReportForm
         Call sub各項目定義変換処理(strSplit, 0)
 
         strSplit = Split(mXml画面定義.Xml店舗, ",")
-        Call sub各項目定義変換処理(strSplit, 1)
+        Call sub各項目定義変換処理(strSplit, C_店舗)
         strSplit = Split(mXml画面定義.Xml年月, ",")
-        Call sub各項目定義変換処理(strSplit, 2)
+        Call sub各項目定義変換処理(strSplit, C_年月)
         strSplit = Split(mXml画面定義.Xml日付, ",")
-        Call sub各項目定義変換処理(strSplit, 3)
+        Call sub各項目定義変換処理(strSplit, C_日付)
         strSplit = Split(mXml画面定義.Xml大分類, ",")
-        Call sub各項目定義変換処理(strSplit, 4)
+        Call sub各項目定義変換処理(strSplit, C_大分)
         strSplit = Split(mXml画面定義.Xml分類, ",")
-        Call sub各項目定義変換処理(strSplit, 5)
+        Call sub各項目定義変換処理(strSplit, C_分類)
         strSplit = Split(mXml画面定義.Xml部門, ",")
-        Call sub各項目定義変換処理(strSplit, 6)
+        Call sub各項目定義変換処理(strSplit, C_部門)
         strSplit = Split(mXml画面定義.Xml仕入先, ",")
-        Call sub各項目定義変換処理(strSplit, 7)
+        Call sub各項目定義変換処理(strSplit, C_仕入先)
         strSplit = Split(mXml画面定義.Xmlメーカー, ",")
-        Call sub各項目定義変換処理(strSplit, 8)
+        Call sub各項目定義変換処理(strSplit, C_メーカー)
         strSplit = Split(mXml画面定義.Xml商品, ",")
-        Call sub各項目定義変換処理(strSplit, 9)
+        Call sub各項目定義変換処理(strSplit, C_商品)
         strSplit = Split(mXml画面定義.Xml得意先, ",")
-        Call sub各項目定義変換処理(strSplit, 10)
+        Call sub各項目定義変換処理(strSplit, C_得意先)
 
         strSplit = Split(mXml画面定義.Xml担当者, ",")
-        Call sub各項目定義変換処理(strSplit, 11)
+        Call sub各項目定義変換処理(strSplit, C_担当者)
 
         strSplit = Split(mXml画面定義.Xmlクラス, ",")
-        Call sub各項目定義変換処理(strSplit, 12)
+        Call sub各項目定義変換処理(strSplit, C_クラス)
 
         strSplit = Split(mXml画面定義.Xml委託, ",")
-        Call sub各項目定義変換処理(strSplit, 13)
+        Call sub各項目定義変換処理(strSplit, C_委託)
 
         strSplit = Split(mXml画面定義.Xmlレポート, ",")
-        Call sub各項目定義変換処理(strSplit, 14)
+        Call sub各項目定義変換処理(strSplit, C_レポート)
 
         strSplit = Split(mXml画面定義.Xmlレジ, ",")
-        Call sub各項目定義変換処理(strSplit, 15)
+        Call sub各項目定義変換処理(strSplit, C_レジ)
 
         'チェックボックス項目設定
         strSplit = Split(mXml画面定義.Xmlチェック1, ",")
         ' Index 1 of this row is converted with CInt, so it must be numeric. A label such as "Use"
         ' in that position fails and triggers the error path.
-        Call subチェックボックス定義変換処理(strSplit, 1)
+        Call subチェックボックス定義変換処理(strSplit, C_チェック1)
 
         strSplit = Split(mXml画面定義.Xmlチェック2, ",")
-        Call subチェックボックス定義変換処理(strSplit, 2)
+        Call subチェックボックス定義変換処理(strSplit, C_チェック2)
 
         'ラジオボックス項目設定
         strSplit = Split(mXml画面定義.Xmlラジオ1, ",")
-        Call subラジオボックス定義変換処理(strSplit, 1)
+        Call subラジオボックス定義変換処理(strSplit, C_ラジオ1)
 
         strSplit = Split(mXml画面定義.Xmlラジオ2, ",")
-        Call subラジオボックス定義変換処理(strSplit, 2)
+        Call subラジオボックス定義変換処理(strSplit, C_ラジオ2)
 
         '帳票ヘッダーA 設定
         strSplit = Split(mXml画面定義.Xml帳票ヘッダーA, ",")
-        Call sub帳票ヘッダー項目定義変換処理(strSplit, 1)
+        Call sub帳票ヘッダー項目定義変換処理(strSplit, C_ヘッダー1)
 
         '帳票ヘッダーB 設定
         strSplit = Split(mXml画面定義.Xml帳票ヘッダーB, ",")
-        Call sub帳票ヘッダー項目定義変換処理(strSplit, 2)
+        Call sub帳票ヘッダー項目定義変換処理(strSplit, C_ヘッダー2)
 
         '帳票ヘッダーC 設定
         strSplit = Split(mXml画面定義.Xml帳票ヘッダーC, ",")
-        Call sub帳票ヘッダー項目定義変換処理(strSplit, 3)
+        Call sub帳票ヘッダー項目定義変換処理(strSplit, C_ヘッダー3)
 
         '帳票ヘッダーD 設定
         strSplit = Split(mXml画面定義.Xml帳票ヘッダーD, ",")
-        Call sub帳票ヘッダー項目定義変換処理(strSplit, 4)
+        Call sub帳票ヘッダー項目定義変換処理(strSplit, C_ヘッダー4)
 
         'プリンター設定
         gstrPrinterNm = mXml画面定義.Xmlプリンター

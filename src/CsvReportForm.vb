@@ -444,7 +444,7 @@ Partial Public Class CsvReportForm
             ' Unless the processing store is 99999, the third box of check item 1 is cleared.
             If gintIni処理店舗 = 99999 Then
             Else
-                .gudtチェックボックス項目Data(1).mblnchkNm3_Chk = False
+                .gudtチェックボックス項目Data(C_チェック1).mblnchkNm3_Chk = False
             End If
             ' Runs before ShowDialog so the dialog opens with a default output order.
             Call subCommand_処理()
@@ -463,7 +463,7 @@ Partial Public Class CsvReportForm
     ''' </summary>
     Private Sub subCommand_処理()
         '出力順:ABCDEF順 3 ; 転記区分順 ４ ; 内税対象分順 5 ; 分類順 2
-        With gFrmプリント範囲.gudtラジオボックス項目Data(2)
+        With gFrmプリント範囲.gudtラジオボックス項目Data(C_ラジオ2)
             If .mblnchkNm1_Chk = False And _
                .mblnchkNm2_Chk = False And _
                .mblnchkNm3_Chk = False And _

@@ -31,8 +31,8 @@ Public Class RptH2162KC_Out
             subテンダー(row)
             sub列(2)
             sub在高(row)
-            sub入出金(row, "NYK_", 20, gudt帳票ヘッダー項目Data(2), {gstrNyk_1_Nm, gstrNyk_2_Nm, gstrNyk_3_Nm, gstrNyk_4_Nm, gstrNyk_5_Nm, gstrNyk_6_Nm, gstrNyk_7_Nm, gstrNyk_8_Nm, gstrNyk_9_Nm, gstrNyk_10_Nm})
-            sub入出金(row, "SYK_", 25, gudt帳票ヘッダー項目Data(2), {gstrSyk_1_Nm, gstrSyk_2_Nm, gstrSyk_3_Nm, gstrSyk_4_Nm, gstrSyk_5_Nm, gstrSyk_6_Nm, gstrSyk_7_Nm, gstrSyk_8_Nm, gstrSyk_9_Nm, gstrSyk_10_Nm})
+            sub入出金(row, "NYK_", 20, gudt帳票ヘッダー項目Data(C_ヘッダー2), {gstrNyk_1_Nm, gstrNyk_2_Nm, gstrNyk_3_Nm, gstrNyk_4_Nm, gstrNyk_5_Nm, gstrNyk_6_Nm, gstrNyk_7_Nm, gstrNyk_8_Nm, gstrNyk_9_Nm, gstrNyk_10_Nm})
+            sub入出金(row, "SYK_", 25, gudt帳票ヘッダー項目Data(C_ヘッダー2), {gstrSyk_1_Nm, gstrSyk_2_Nm, gstrSyk_3_Nm, gstrSyk_4_Nm, gstrSyk_5_Nm, gstrSyk_6_Nm, gstrSyk_7_Nm, gstrSyk_8_Nm, gstrSyk_9_Nm, gstrSyk_10_Nm})
             sub列(3)
             sub生産性(row)
             subポイント(row)
@@ -108,7 +108,7 @@ Public Class RptH2162KC_Out
     End Function
 
     Private Sub sub純売上(ByVal row As DataRow)
-        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(1)
+        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー1)
         sub見出し(udtA.mstrHeaderNm1, udtA.mstrHeaderNm2, udtA.mstrHeaderNm3, udtA.mstrHeaderNm4)
         sub行(udtA.mstrHeaderNm5, fnc数(row, "URI_TOTAL_URI_KAI"), fnc数(row, "URI_TOTAL_URI_KIN"))
         sub行(udtA.mstrHeaderNm6, fnc数(row, "URI_HENPIN_KAI"), fnc数(row, "URI_HENPIN_KIN"))
@@ -130,8 +130,8 @@ Public Class RptH2162KC_Out
     End Sub
 
     Private Sub sub消費税計算(ByVal row As DataRow)
-        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(1)
-        Dim udtB As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(2)
+        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー1)
+        Dim udtB As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー2)
         sub見出し(udtA.mstrHeaderNm26, udtA.mstrHeaderNm27, Nothing, Nothing)
         sub税行(udtB.mstrHeaderNm1, row("VAT_T_TAXABLE_URI"), row("VAT_T_TAXABLE_TAX"), row("VAT_T_TAXABLE_URIS"))
         If gobjCommDB.MultipleTax = 1 Then
@@ -147,7 +147,7 @@ Public Class RptH2162KC_Out
     ''' 税抜売上・税金額・税込額の３行
     ''' </summary>
     Private Sub sub税行(ByVal str名称 As String, ByVal objUri As Object, ByVal objTax As Object, ByVal objUris As Object)
-        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(1)
+        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー1)
         sub行(str名称, Nothing, Nothing)
         sub行("  " & Trim(udtA.mstrHeaderNm28), Nothing, fnc数(CDec(objUri)))
         sub行("  " & Trim(udtA.mstrHeaderNm29), Nothing, fnc数(CDec(objTax)))
@@ -155,7 +155,7 @@ Public Class RptH2162KC_Out
     End Sub
 
     Private Sub subテンダー(ByVal row As DataRow)
-        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(1)
+        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー1)
         Dim strTen() As String = {gstrTen_1_Nm, gstrTen_2_Nm, gstrTen_3_Nm, gstrTen_4_Nm, gstrTen_5_Nm, gstrTen_6_Nm, gstrTen_7_Nm, gstrTen_8_Nm, gstrTen_9_Nm, gstrTen_10_Nm,
                                   gstrTen_11_Nm, gstrTen_12_Nm, gstrTen_13_Nm, gstrTen_14_Nm, gstrTen_15_Nm, gstrTen_16_Nm, gstrTen_17_Nm, gstrTen_18_Nm, gstrTen_19_Nm, gstrTen_20_Nm}
         Dim strTenA() As String = {gstrTenA_1_Nm, gstrTenA_2_Nm, gstrTenA_3_Nm, gstrTenA_4_Nm, gstrTenA_5_Nm, gstrTenA_6_Nm, gstrTenA_7_Nm, gstrTenA_8_Nm, gstrTenA_9_Nm, gstrTenA_10_Nm,
@@ -174,7 +174,7 @@ Public Class RptH2162KC_Out
             sub行(strTenA(i - 1), fnc数(row, "TENA_" & i & "_KAI"), fnc数(row, "TENA_" & i & "_KIN"))
             decKIN += CDec(row("TENA_" & i & "_KIN"))
         Next
-        sub行(gudt帳票ヘッダー項目Data(2).mstrHeaderNm30, Nothing, fnc数(row, "TENA_CYOSEI_KIN"))
+        sub行(gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm30, Nothing, fnc数(row, "TENA_CYOSEI_KIN"))
         sub行(udtA.mstrHeaderNm24, Nothing, fnc数(decKIN))
     End Sub
 
@@ -187,9 +187,9 @@ Public Class RptH2162KC_Out
     End Function
 
     Private Sub sub在高(ByVal row As DataRow)
-        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(1)
-        Dim udtB As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(2)
-        Dim udtC As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(3)
+        Dim udtA As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー1)
+        Dim udtB As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー2)
+        Dim udtC As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー3)
         sub見出し(udtA.mstrHeaderNm16, Nothing, Nothing, Nothing)
         sub行(udtB.mstrHeaderNm15, fnc数(row, "ZAI_S_KAI"), Nothing)
         sub行(udtA.mstrHeaderNm18, Nothing, fnc数(row, "ZAI_J_KIN"))
@@ -213,7 +213,7 @@ Public Class RptH2162KC_Out
     End Sub
 
     Private Sub sub生産性(ByVal row As DataRow)
-        Dim udtB As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(2)
+        Dim udtB As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー2)
         Dim decUri As Decimal = CDec(row("VAT_T_TAXABLE_URI")) + CDec(row("VAT_N_TAXABLE_URI"))
         Dim decKyaku As Decimal = CDec(row("PDC_KYAKU"))
         Dim decKosu As Decimal = CDec(row("PDC_KOSU"))
@@ -226,8 +226,8 @@ Public Class RptH2162KC_Out
     End Sub
 
     Private Sub subポイント(ByVal row As DataRow)
-        Dim udtB As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(2)
-        Dim udtD As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(4)
+        Dim udtB As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー2)
+        Dim udtD As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー4)
         Dim decUse As Decimal = 0
         If gintPoint_Tender >= 1 And gintPoint_Tender <= 10 Then decUse = CDec(row("TENA_" & gintPoint_Tender & "_KIN"))
         sub見出し(udtB.mstrHeaderNm10, Nothing, Nothing, Nothing)
@@ -246,7 +246,7 @@ Public Class RptH2162KC_Out
 
     Private Sub sub取消中止(ByVal row As DataRow)
         If gintIni取消中止 <> 1 Then Exit Sub
-        Dim udtD As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(4)
+        Dim udtD As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー4)
         sub見出し(udtD.mstrHeaderNm1 & "・" & udtD.mstrHeaderNm3, Nothing, Nothing, Nothing)
         sub行(udtD.mstrHeaderNm1, fnc数(row, "CANCEL1_KAI"), fnc数(row, "CANCEL1_KIN"))
         sub行(udtD.mstrHeaderNm2, fnc数(row, "CANCEL2_KAI"), fnc数(row, "CANCEL2_KIN"))
@@ -256,7 +256,7 @@ Public Class RptH2162KC_Out
 
     Private Sub sub免税(ByVal row As DataRow)
         If gintTaxFree <> 1 Then Exit Sub
-        Dim udtC As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(3)
+        Dim udtC As 帳票ヘッダー項目 = gudt帳票ヘッダー項目Data(C_ヘッダー3)
         sub見出し(Trim(udtC.mstrHeaderNm13) & " " & gstrTen_X_Nm, Nothing, Nothing, Nothing)
         sub行(udtC.mstrHeaderNm14, fnc数(row, "MEN_KAI"), Nothing)
         sub行(udtC.mstrHeaderNm15, Nothing, fnc数(row, "MEN_TAI"))
