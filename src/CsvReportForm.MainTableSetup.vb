@@ -53,8 +53,8 @@ Partial Public Class CsvReportForm
         ' repeated by any later Add throws DuplicateNameException.
         AddNetSalesColumns()                                    '// データテーブル[純売上]
         InitTenderColumns()                                     '// データテーブル[テンダー]
-        InitStockColumns()                                      '// データテーブル[在高]
-        InitReceiptColumns()                                    '// データテーブル[入金]
+        InitCashOnHandColumns()                                 '// データテーブル[在高]
+        InitDepositColumns()                                    '// データテーブル[入金]
         AddCashOutColumns()                                     '// データテーブル[出金]
         AddConsumptionTaxColumns()                              '// データテーブル[消費税計算]
         AddProductivityColumns()                                '// データテーブル[生産性分析]

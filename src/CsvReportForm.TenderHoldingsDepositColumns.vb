@@ -369,7 +369,7 @@ Partial Public Class CsvReportForm
     ''' same rules apply as for the tender columns. Each name can be added only once per table.
     ''' Defaults reach only rows created afterwards, so run this before rows are added.
     ''' </summary>
-    Public Sub InitStockColumns()
+    Public Sub InitCashOnHandColumns()
 
         '在高数量
         gdtbMain.Columns.Add("ZAI_S_KAI",GetType(Integer))
@@ -416,7 +416,7 @@ Partial Public Class CsvReportForm
     ''' It must run once per table and before rows are added. Adding a slot means both an Add and a
     ''' matching DefaultValue line, under the same name.
     ''' </summary>
-    Public Sub InitReceiptColumns()
+    Public Sub InitDepositColumns()
         '入金/1会
         gdtbMain.Columns.Add("NYK_1_KAI",GetType(Decimal))
         ' A new row gets 0 for both the count and the amount of every deposit slot, so an unused

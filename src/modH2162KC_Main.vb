@@ -362,7 +362,7 @@ Module ModH2162KC_Main
     ''' </summary>
     Public gobjCommDB As New clsCommDB.mclsCommDB                             '共通処理
     Public gobjTenpo As New clsTENPO.mclsTENPO                              '店舗マスタ
-    Public gobjRegmf As New RegisterMaster.RegisterMasterRecord             '商品マスタ
+    Public gobjRegmf As New RegisterMaster.RegisterMasterRecord             'レジマスタ
     Public gobjSystm As New clsSYSTM.mclsSYSTM
     Public gobjSname As New clsSNAME.mclsSNAME
     Public gobjEigyo As New clsEIGYO.mclsEIGYO
